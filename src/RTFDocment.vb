@@ -13,7 +13,6 @@ Public Class RTFDocment
         ' Text is split on CR only, so the LF of a CRLF starts the next line and is written as is.
         Dim blines = text.Split(Chr(13))
         Dim d As Integer
-        Dim h As String
         For Each line As String In blines
             Dim chars() As Char = line.ToCharArray
             ' cf holds RTF control words that format each line.
@@ -29,11 +28,12 @@ Public Class RTFDocment
                     End If
                     sb.Append(c)
                 ElseIf d <> 0 Then
-                    ' A negative Asc value is a double-byte code; -12345 + 65536 = 53191 = CFC7,
-                    ' written as \'cf\'c7.
-                    If d < 0 Then d += 65536
-                    h = Hex(d)
-                    sb.Append("\'" & h.Substring(0, 2) & "\'" & h.Substring(2, 2)) 'Ansi字符，处理Rtf编码
+                    ' A negative Asc value is a double-byte code. It is written as \uN? with N the
+                    ' signed 16-bit Unicode value, so 中 (&H4E2D) gives \u20013? and 马 (&H9A6C)
+                    ' gives \u-25940?; \uc1 in the header makes readers skip the "?".
+                    d = AscW(c)
+                    If d > 32767 Then d -= 65536
+                    sb.Append("\u" & d.ToString & "?") 'Unicode字符，处理Rtf编码
                 End If
             Next
             sb.AppendLine("\par")

@@ -165,14 +165,14 @@ Partial Class frmMain1_2
         '
         'mnu全部显示
         '
-        Me.mnu全部显示.Checked = True
-        Me.mnu全部显示.CheckState = System.Windows.Forms.CheckState.Checked
         Me.mnu全部显示.Name = "mnu全部显示"
         Me.mnu全部显示.Size = New System.Drawing.Size(124, 22)
         Me.mnu全部显示.Text = "全部显示"
         '
         'mnu分页显示
         '
+        Me.mnu分页显示.Checked = True
+        Me.mnu分页显示.CheckState = System.Windows.Forms.CheckState.Checked
         Me.mnu分页显示.Name = "mnu分页显示"
         Me.mnu分页显示.Size = New System.Drawing.Size(124, 22)
         Me.mnu分页显示.Text = "分页显示"

@@ -105,7 +105,7 @@ Public Class frmMain1_2
         End Set
     End Property
 
-    Private Sub mnu导出当前记录_Click() Handles mnu导出当前记录.Click
+    Private Sub mnu导出当前记录_Click() Handles mnu导出当前记录.Click, tBtn导出.Click
         If Not QQMsg Is Nothing Then
             Dim fName As String
             ' Both numbers must be at least 10000 for the name to use them; otherwise the file
@@ -386,7 +386,7 @@ Public Class frmMain1_2
     End Sub
 
     Private Sub mnu使用帮助_Click() Handles mnu使用帮助.Click
-        Dim fName As String = Application.StartupPath & "\使用帮助.pdf"
+        Dim fName As String = IO.Path.Combine(Application.StartupPath, "使用帮助.pdf")
         If FileIO.FileSystem.FileExists(fName) Then
             Process.Start(fName)
         Else
