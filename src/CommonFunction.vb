@@ -48,6 +48,18 @@ Public Class CommonFunction
     End Function
 
     ''' <summary>
+    ''' Opens a document or a web address with the desktop's own handler. Mono's shell execute
+    ''' gives up on a file that is not executable and on an address, so there xdg-open is asked.
+    ''' </summary>
+    Public Shared Sub OpenWithShell(target As String)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Process.Start("xdg-open", """" & target & """")
+        Else
+            Process.Start(target)
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Doubling embedded quotes keeps selfUin inside the quoted table name.
     ''' </summary>
     Private Shared Function QuoteName(name As String) As String

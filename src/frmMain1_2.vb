@@ -388,7 +388,7 @@ Public Class frmMain1_2
     Private Sub mnu使用帮助_Click() Handles mnu使用帮助.Click
         Dim fName As String = IO.Path.Combine(Application.StartupPath, "使用帮助.pdf")
         If FileIO.FileSystem.FileExists(fName) Then
-            Process.Start(fName)
+            CommonFunction.OpenWithShell(fName)
         Else
             MsgBox("找不到 使用帮助.pdf", MsgBoxStyle.Information)
         End If
@@ -536,6 +536,6 @@ Public Class frmMain1_2
     End Sub
 
     Private Sub sLbl1_Click() Handles sLbl1.Click
-        Process.Start("http://www.syvivel.net")
+        CommonFunction.OpenWithShell("http://www.syvivel.net")
     End Sub
 End Class
