@@ -121,9 +121,9 @@ Public Class frmMain1_2
                 sfd.Filter = "RTF文件|*.rtf"
                 sfd.FileName = fName
                 If sfd.ShowDialog = Windows.Forms.DialogResult.OK Then
-                    ' Saves what the box holds, so in paged mode only the current page is
-                    ' exported.
-                    RichTextBox1.SaveFile(sfd.FileName, RichTextBoxStreamType.RichText)
+                    ' Saves the document last put in the box, so in paged mode only the current
+                    ' page is exported. Mono's SaveFile writes Chinese as broken \'hhhh escapes.
+                    IO.File.WriteAllText(sfd.FileName, rtf.sb.ToString)
                 End If
             End Using
         End If
