@@ -42,6 +42,8 @@ Public Module TestSupport
                              End Sub
         If start Is Nothing Then msg.GetMsg() Else start()
         Assert.True(done.WaitOne(20000), "the read raised neither Complete nor Fail")
+        ' GetMsg starts the next read only once this one's thread has stopped.
+        CType(GetType(PhoneQQMsg).GetField("_bgThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(msg), Thread).Join()
         Return failed
     End Function
 
