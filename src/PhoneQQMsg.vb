@@ -1464,7 +1464,7 @@ Partial Public Class PhoneQQMsg
                 FileGet(freeNum, tmpByts)
                 ' When the high two bytes are zero, the size is read as big-endian, which means
                 ' layout C.
-                If tmpByts(0) + tmpByts(1) = 0 Then
+                If tmpByts(0) = 0 AndAlso tmpByts(1) = 0 Then
                     cn3 = tmpByts(0) * 256 ^ 3 + tmpByts(1) * 256 ^ 2 + tmpByts(2) * 256 + tmpByts(3)
                     ' The size is accepted only if the same value appears again at 1-based
                     ' position cn3 + 25.
@@ -1477,7 +1477,7 @@ Partial Public Class PhoneQQMsg
                         End If
                     Else : type = MsgFileType.Unknown
                     End If
-                ElseIf tmpByts(2) + tmpByts(3) = 0 Then
+                ElseIf tmpByts(2) = 0 AndAlso tmpByts(3) = 0 Then
                     ' This is the mirror test for a little-endian size and selects D.
                     cn3 = tmpByts(3) * 256 ^ 3 + tmpByts(2) * 256 ^ 2 + tmpByts(1) * 256 + tmpByts(0)
                     If cn3 + 24 < fileSize Then

@@ -185,12 +185,14 @@ Public Class LayoutTests
     <InlineData(True, MsgFileType.Hex_52444244_C)>
     <InlineData(False, MsgFileType.Hex_52444244_D)>
     Public Sub Hex52444244CD_BigOrLittleEndian(big As Boolean, type As MsgFileType)
+        ' The first record's size is &H2FE, whose two low bytes sum over 255.
+        Dim more As New String("好"c, 360)
         Dim f As String = WriteFile(IO.Path.Combine(NewFolder(), O & ".db"), Encoding.ASCII.GetBytes("RDBD"), Num(S, 4, big), New Byte(3) {}, Num(2, 4, big),
-            New Byte(3) {}, RecCD(S, "小明", D1, CN, big), RecCD(O, "小红", D2, "好的", big))
+            New Byte(3) {}, RecCD(S, "小明", D1, CN & more, big), RecCD(O, "小红", D2, "好的", big))
         Dim msg As PhoneQQMsg = Open(f, type)
         Assert.False(Read(msg))
         Assert.Equal({S, O}, {msg.SelfNumber, msg.OtherNumber})
-        Assert.Equal(Row(S, "小明", D1, CNRead) & "|" & Row(O, "小红", D2, "好的"), Rows(msg))
+        Assert.Equal(Row(S, "小明", D1, CNRead & more) & "|" & Row(O, "小红", D2, "好的"), Rows(msg))
     End Sub
 
     <Fact>
