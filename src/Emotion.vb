@@ -8,25 +8,25 @@ Public Class Emotion
 
         Dim n As Integer
         Try
-            Dim sr As New IO.StreamReader(fileName, System.Text.Encoding.Default)
-            Dim data() As String
+            Using sr As New IO.StreamReader(fileName, System.Text.Encoding.Default)
+                Dim data() As String
 
-            While Not sr.EndOfStream
-                data = sr.ReadLine().Split(" ")
-                ' Only lines with exactly one space, giving a value and a name, are kept.
-                If data.Length = 2 Then
-                    n = expV.Length
-                    ' expV and expT grow together, so index i in one always matches index i in the
-                    ' other.
-                    ReDim Preserve expV(n), expT(n)
-                    ' The value converts to Byte, so a non-numeric value or one above 255 throws
-                    ' and ends reading at that line.
-                    expV(n) = data(0)
-                    expT(n) = data(1)
-                End If
-            End While
+                While Not sr.EndOfStream
+                    data = sr.ReadLine().Split(" ")
+                    ' Only lines with exactly one space, giving a value and a name, are kept.
+                    If data.Length = 2 Then
+                        n = expV.Length
+                        ' expV and expT grow together, so index i in one always matches index i in the
+                        ' other.
+                        ReDim Preserve expV(n), expT(n)
+                        ' The value converts to Byte, so a non-numeric value or one above 255 throws
+                        ' and ends reading at that line.
+                        expV(n) = data(0)
+                        expT(n) = data(1)
+                    End If
+                End While
 
-            sr.Close()
+            End Using
         Catch ex As Exception
 
         End Try

@@ -19,19 +19,18 @@ Public Class RTFDocment
             sb.Append(cf & " ")
 
             For Each c As Char In chars
-                d = Asc(c)
+                d = AscW(c)
                 ' Zero characters are dropped.
-                If d < 256 AndAlso d > 0 Then
+                If d < 128 AndAlso d > 0 Then
                     ' Braces and backslashes are RTF control characters and must be escaped.
                     If c = "{"c Or c = "}"c Or c = "\" Then
                         sb.Append("\")
                     End If
                     sb.Append(c)
                 ElseIf d <> 0 Then
-                    ' A negative Asc value is a double-byte code. It is written as \uN? with N the
-                    ' signed 16-bit Unicode value, so 中 (&H4E2D) gives \u20013? and 马 (&H9A6C)
-                    ' gives \u-25940?; \uc1 in the header makes readers skip the "?".
-                    d = AscW(c)
+                    ' Any other character is written as \uN? with N the signed 16-bit Unicode
+                    ' value, whatever the system code page, so 中 (&H4E2D) gives \u20013? and 马
+                    ' (&H9A6C) gives \u-25940?; \uc1 in the header makes readers skip the "?".
                     If d > 32767 Then d -= 65536
                     sb.Append("\u" & d.ToString & "?") 'Unicode字符，处理Rtf编码
                 End If

@@ -463,12 +463,11 @@ Public Class frmMain1_2
         sPgb1.Value = 0
 
         ' Paged mode renders by selecting index 0. That raises tCbo页码_SelectedIndexChanged,
-        ' which sets PageIndex = 1. With no pages nothing is selected and nothing is rendered.
+        ' which sets PageIndex = 1. With no pages the empty list is rendered whole, which clears
+        ' the last contact's page from the box and from the export.
         CreatePage()
-        If PageView = True Then
-            If PageCount > 0 Then
-                tCbo页码.SelectedIndex = 0
-            End If
+        If PageView = True AndAlso PageCount > 0 Then
+            tCbo页码.SelectedIndex = 0
         Else
             ShowMsg()
         End If

@@ -85,6 +85,41 @@ Public Class MainWindowTests
         Assert.Equal(Color.FromArgb(0, 128, 0).ToArgb, box.SelectionColor.ToArgb)
         box.Select(box.Text.IndexOf("消息1"), 3)
         Assert.Equal(Color.FromArgb(255, 0, 0).ToArgb, box.SelectionColor.ToArgb)
+        ' Page 1 again where the ANSI code page is not 936.
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+        Try
+            f.mnu下一页.PerformClick()
+            f.mnu首页.PerformClick()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        Assert.StartsWith("20002 " & vbLf & "你好[表情=微笑]" & vbLf, box.Text)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ContactWithNoMessagesLeavesNoPageOfTheLastOne()
+        LoadDataFiles()
+        Dim file As String = IO.Path.Combine(NewFolder(), "10001.db")
+        Using cn As New Data.SQLite.SQLiteConnection("Data Source=" & file), cm As New Data.SQLite.SQLiteCommand("", cn)
+            cn.Open()
+            For Each other As String In {"20002", "30003"}
+                cm.CommandText = "create table mr_friend_" & other & "(_id integer primary key autoincrement, senderuin integer, msg text, time integer)"
+                cm.ExecuteNonQuery()
+            Next
+            cm.CommandText = "insert into mr_friend_20002(senderuin, msg, time) values(20002, '你好', 0)"
+            cm.ExecuteNonQuery()
+        End Using
+        Dim f As New frmMain1_2
+        f.Show()
+        f.LoadChatFile(file)
+        f.tCboOther.SelectedIndex = 0
+        WaitFor(Function() f.RichTextBox1.Text.Contains("你好"))
+        Dim msg As Object = GetType(frmMain1_2).GetField("_QQMsg", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+        CType(GetType(PhoneQQMsg).GetField("_bgThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(msg), Threading.Thread).Join()
+        f.tCboOther.SelectedIndex = 1
+        WaitFor(Function() f.sLbl2.Text = "总记录数=0条" AndAlso f.RichTextBox1.Text = "")
         f.Close()
     End Sub
 
