@@ -116,8 +116,7 @@ Public Class MainWindowTests
         f.LoadChatFile(file)
         f.tCboOther.SelectedIndex = 0
         WaitFor(Function() f.RichTextBox1.Text.Contains("你好"))
-        Dim msg As Object = GetType(frmMain1_2).GetField("_QQMsg", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
-        CType(GetType(PhoneQQMsg).GetField("_bgThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(msg), Threading.Thread).Join()
+        JoinRead(GetType(frmMain1_2).GetField("_QQMsg", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
         f.tCboOther.SelectedIndex = 1
         WaitFor(Function() f.sLbl2.Text = "总记录数=0条" AndAlso f.RichTextBox1.Text = "")
         f.Close()

@@ -42,9 +42,15 @@ Public Module TestSupport
                              End Sub
         If start Is Nothing Then msg.GetMsg() Else start()
         Assert.True(done.WaitOne(20000), "the read raised neither Complete nor Fail")
-        ' GetMsg starts the next read only once this one's thread has stopped.
-        CType(GetType(PhoneQQMsg).GetField("_bgThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(msg), Thread).Join()
+        JoinRead(msg)
         Return failed
     End Function
+
+    ''' <summary>
+    ''' Waits for the read's thread to stop: GetMsg starts the next read only once it has.
+    ''' </summary>
+    Public Sub JoinRead(msg As PhoneQQMsg)
+        CType(GetType(PhoneQQMsg).GetField("_bgThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(msg), Thread).Join()
+    End Sub
 
 End Module
