@@ -162,6 +162,9 @@ Public Class frmMain1_2
         QQMsg = path
 
         RichTextBox1.Clear()
+        ' The export writes rtf, so the last file's document is emptied with the box.
+        rtf = New RTFDocment
+        rtf.Complete()
         tCbo页码.Items.Clear()
         tCboSelf.Items.Clear()
         tCboOther.Items.Clear()

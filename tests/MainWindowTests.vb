@@ -117,6 +117,10 @@ Public Class MainWindowTests
         f.tCboOther.SelectedIndex = 0
         WaitFor(Function() f.RichTextBox1.Text.Contains("你好"))
         JoinRead(GetType(frmMain1_2).GetField("_QQMsg", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
+        ' Opened again, nothing is picked yet, so the export holds none of the last messages.
+        f.LoadChatFile(file)
+        Dim rtf As RTFDocment = GetType(frmMain1_2).GetField("rtf", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+        Assert.DoesNotContain("\u20320?", rtf.sb.ToString)
         f.tCboOther.SelectedIndex = 1
         WaitFor(Function() f.sLbl2.Text = "总记录数=0条" AndAlso f.RichTextBox1.Text = "")
         f.Close()
