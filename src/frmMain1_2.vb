@@ -148,18 +148,18 @@ Public Class frmMain1_2
     ''' 打开聊天记录文件
     ''' </summary>
     Public Sub LoadChatFile(ByVal fileName As String)
-        Dim path As PhoneQQMsg = New PhoneQQMsg(fileName)
+        Dim newMsg As PhoneQQMsg = New PhoneQQMsg(fileName)
 
         ' An unrecognised file is rejected before QQMsg is replaced, so the file already open
         ' stays loaded.
-        If path.FileType = MsgFileType.Unknown Then
+        If newMsg.FileType = MsgFileType.Unknown Then
             frmFail.ShowDialog(Me)
             Exit Sub
         End If
 
         ' Assigned before any picker appears, so a cancelled picker below still leaves this
         ' file current.
-        QQMsg = path
+        QQMsg = newMsg
 
         RichTextBox1.Clear()
         ' The export writes rtf, so the last file's document is emptied with the box.
@@ -176,9 +176,9 @@ Public Class frmMain1_2
             tCbo页码.Enabled = True
         End If
 
-        ' File types up to 10 are read at once. Higher types wait for a contact to be picked
-        ' in tCboOther.
-        If QQMsg.FileType <= 10 Then
+        ' File types up to Hex_52444244_D are read at once. Higher types wait for a contact to
+        ' be picked in tCboOther.
+        If QQMsg.FileType <= MsgFileType.Hex_52444244_D Then
             tLbl3.Visible = False
             tCboSelf.Visible = False
             tLbl4.Visible = False
@@ -244,15 +244,15 @@ Public Class frmMain1_2
             rtf = New RTFDocment
             ' A page outside 1..PageCount leaves the box unchanged.
             If page >= 1 And page <= PageCount Then
-                Dim sn As Integer = (page - 1) * _pageRecords
+                Dim firstIndex As Integer = (page - 1) * _pageRecords
                 ' Last index of the page, clipped to the list. Page 3 of 45 messages gives
                 ' 40..59, clipped to 44.
-                Dim [eNum] As Integer = page * _pageRecords - 1
-                If [eNum] > QQMsg.MsgLst.Count - 1 Then
-                    [eNum] = QQMsg.MsgLst.Count - 1
+                Dim lastIndex As Integer = page * _pageRecords - 1
+                If lastIndex > QQMsg.MsgLst.Count - 1 Then
+                    lastIndex = QQMsg.MsgLst.Count - 1
                 End If
                 Dim rtfColor As String
-                For i As Integer = sn To [eNum]
+                For i As Integer = firstIndex To lastIndex
                     With QQMsg.MsgLst(i)
                         ' Cases are tested in order, so if both numbers are equal the self
                         ' colour wins.
@@ -499,7 +499,7 @@ Public Class frmMain1_2
         ' label shows the ratio as a percentage, so 3 of 12 gives "25%".
         sPgb1.Maximum = totalNum
         sPgb1.Value = stepNum
-        sLbl2.Text = (CType(stepNum, Double) / CType(totalNum, Double)).ToString("#%")
+        sLbl2.Text = (stepNum / totalNum).ToString("#%")
     End Sub
 
 
