@@ -42,7 +42,6 @@ Public Class Emotion
     End Function
 
     Public Shared Function ReplaceEmo(ByVal text As String) As String
-        Dim str() As String = New String() {}
         Dim n As Integer = 0
         Dim c As Byte
         n = text.IndexOf(Chr(20), n)

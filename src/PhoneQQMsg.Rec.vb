@@ -72,7 +72,7 @@ Partial Public Class PhoneQQMsg
         Dim freeNum As Integer = FreeFile()
         Dim fileSize As Long = FileLen(_dataFile)
         Dim item As MsgItem
-        Dim stepnum, time As Integer, name_length, txt_length As Short
+        Dim number, time As Integer, name_length, txt_length As Short
         Dim stepflag As Integer = 0, tlv_offset As Long = 12
         Dim stepsize As Integer = 1024 * 50
         Dim totalnum As Integer = Int(fileSize / stepsize)
@@ -81,27 +81,27 @@ Partial Public Class PhoneQQMsg
 
             ' get_chatinfo takes no number from this file's name; both come from the header.
             Seek(freeNum, 5)
-            FileGet(freeNum, stepnum)
-            If stepnum < 0 Then
-                _selfNumber = stepnum + 4294967296
+            FileGet(freeNum, number)
+            If number < 0 Then
+                _selfNumber = number + 4294967296
             Else
-                _selfNumber = stepnum
+                _selfNumber = number
             End If
-            FileGet(freeNum, stepnum)
-            If stepnum < 0 Then
-                _otherNumber = stepnum + 4294967296
+            FileGet(freeNum, number)
+            If number < 0 Then
+                _otherNumber = number + 4294967296
             Else
-                _otherNumber = stepnum
+                _otherNumber = number
             End If
 
             Do While Not EOF(freeNum)
                 item = New MsgItem
 
-                FileGet(freeNum, stepnum)
-                If stepnum < 0 Then
-                    item.SendNumber = stepnum + 4294967296
+                FileGet(freeNum, number)
+                If number < 0 Then
+                    item.SendNumber = number + 4294967296
                 Else
-                    item.SendNumber = stepnum
+                    item.SendNumber = number
                 End If
                 FileGet(freeNum, time)
                 item.SendDate = New Date(1970, 1, 1, 8, 0, 0).AddSeconds(time)

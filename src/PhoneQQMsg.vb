@@ -27,7 +27,7 @@ Partial Public Class PhoneQQMsg
         End Get
         Set(ByVal value As String)
             _imei = value
-            ' An empty IMEI leaves Xorkeys with no elements, and DecryptBtys then fails on its
+            ' An empty IMEI leaves Xorkeys with no elements, and DecryptByts then fails on its
             ' first index.
             ReDim Xorkeys(_imei.Length - 1)
             For idx As Integer = 0 To _imei.Length - 1
@@ -123,7 +123,6 @@ Partial Public Class PhoneQQMsg
             ' file header when the file is parsed.
             Case MsgFileType.Hex_52444244_A
                 txt = IO.Path.GetFileNameWithoutExtension(_dataFile)
-                txt = IO.Path.GetFileNameWithoutExtension(_dataFile)
                 If IsNumeric(txt) AndAlso txt.Length >= 5 Then
                     _otherNumber = Convert.ToUInt32(txt)
                 End If
@@ -167,7 +166,7 @@ Partial Public Class PhoneQQMsg
     ''' b2 Xor &amp;H34, b3. The input needs an even length, which Encoding.Unicode.GetBytes always
     ''' gives.
     ''' </summary>
-    Public Shared Function DecryptBtys(byts() As Byte) As Byte()
+    Public Shared Function DecryptByts(byts() As Byte) As Byte()
         Dim bts(byts.GetUpperBound(0)) As Byte
         Dim ks_idx As Integer = 0
         For idx As Integer = 0 To byts.GetUpperBound(0) Step 2
@@ -258,7 +257,7 @@ Partial Public Class PhoneQQMsg
                         ' Friends.uin holds the number scrambled. It is decoded, hashed as ASCII,
                         ' and the hash is matched against the mr_friend_ suffixes.
                         bts = Encoding.Unicode.GetBytes(dr.GetString(0))
-                        bts = DecryptBtys(bts)
+                        bts = DecryptByts(bts)
                         bys = md5.ComputeHash(Encoding.ASCII.GetBytes(Encoding.Unicode.GetString(bts)))
                         tmp_txt = ""
                         For idx = 0 To bys.GetUpperBound(0)
@@ -568,7 +567,7 @@ Partial Public Class PhoneQQMsg
         End Try
     End Sub
     Private Sub get_SQLite_C()
-        Dim cn As SQLiteConnection = New SQLiteConnection, cm As SQLiteCommand
+        Dim cn As SQLiteConnection, cm As SQLiteCommand
         Dim bts(), bts2() As Byte
         Dim md5 As Security.Cryptography.MD5CryptoServiceProvider
         md5 = New Security.Cryptography.MD5CryptoServiceProvider
@@ -612,7 +611,7 @@ Partial Public Class PhoneQQMsg
                         ' senderuin and msg are both stored XOR-scrambled. A sender that does not
                         ' decode to a number leaves SendNumber at 0.
                         bts = Encoding.Unicode.GetBytes(dr(0).ToString)
-                        bts = DecryptBtys(bts)
+                        bts = DecryptByts(bts)
                         temp_txt = Encoding.Unicode.GetString(bts)
                         If IsNumeric(temp_txt) Then item.SendNumber = Convert.ToUInt32(temp_txt)
                         If item.SendNumber = SelfNumber Then
@@ -621,7 +620,7 @@ Partial Public Class PhoneQQMsg
                             item.SendName = OtherName
                         End If
                         bts = Encoding.Unicode.GetBytes(dr(1).ToString)
-                        bts = DecryptBtys(bts)
+                        bts = DecryptByts(bts)
                         item.SendText = Encoding.Unicode.GetString(bts)
                         ' Control character &H16 in the decoded text becomes the "[图片]"
                         ' placeholder.
@@ -656,7 +655,7 @@ Partial Public Class PhoneQQMsg
         Dim fileSize As Long = FileLen(_dataFile)
         Dim item As MsgItem
         Dim tlv_type As Byte
-        Dim stepflag As Integer = 0, tlv_offset As Long = 0, tlv_size As Integer, stepnum As Integer
+        Dim stepflag As Integer = 0, tlv_offset As Long = 0
         Dim stepsize As Integer = 1024 * 50, tlv_length As Short
         Dim totalnum As Integer = Int(fileSize / stepsize)
         freeNum = FreeFile()
@@ -670,7 +669,6 @@ Partial Public Class PhoneQQMsg
                 FileGet(freeNum, byts)
                 ' The text length comes from the first two bytes, big-endian, with 168 taken off
                 ' the high byte: &HA9,&H10 gives (169-168)*256+16 = 272.
-                tlv_length = (byts(0) - 168) * 256 + byts(1)
                 tlv_length = (byts(0) - 168) * 256 + byts(1)
 
 
@@ -750,12 +748,12 @@ Partial Public Class PhoneQQMsg
     End Sub
     Private Sub get_2508()
         Dim byts() As Byte
-        Dim tlv_type As Byte, tlv_length As Short
+        Dim tlv_length As Short
         Dim item As MsgItem
         Dim freeNum As Integer
         Dim fileSize As Long = FileLen(_dataFile)
         freeNum = FreeFile()
-        Dim tlv_offset As Long = 0, tlv_size As Integer, stepsize As Integer, stepflag As Integer, stepnum As Integer
+        Dim tlv_offset As Long = 0, stepsize As Integer, stepflag As Integer, number As Integer
         stepsize = 1024 * 50
         Dim totalnum As Integer = Int(fileSize / stepsize)
         Try
@@ -771,11 +769,11 @@ Partial Public Class PhoneQQMsg
                 ' FileGet into an Integer reads four little-endian bytes as a signed value. A
                 ' negative result has 2^32 added so the full UInteger range survives: -1 becomes
                 ' 4294967295.
-                FileGet(freeNum, stepnum)
-                If stepnum < 0 Then
-                    item.SendNumber = stepnum + 4294967296
+                FileGet(freeNum, number)
+                If number < 0 Then
+                    item.SendNumber = number + 4294967296
                 Else
-                    item.SendNumber = stepnum
+                    item.SendNumber = number
                 End If
 
 
@@ -822,9 +820,9 @@ Partial Public Class PhoneQQMsg
         Dim byts() As Byte
         Dim freeNum As Integer = FreeFile()
         Dim const_date As Date = New Date(1970, 1, 1, 8, 0, 0)
-        Dim rec_num, flag, flagnum As Integer
+        Dim rec_num As Integer
         Dim item As MsgItem
-        Dim tlv_type, tlv_length, time As Integer, stepnum As Integer
+        Dim tlv_type, time As Integer, number As Integer
         Try
             FileOpen(freeNum, _dataFile, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
 
@@ -845,11 +843,11 @@ Partial Public Class PhoneQQMsg
                 ' The first field is the record size. The text is tlv_type - 38 bytes, after 4
                 ' sender, 26 name, 4 time and 1 skipped byte.
                 FileGet(freeNum, tlv_type)
-                FileGet(freeNum, stepnum)
-                If stepnum < 0 Then
-                    item.SendNumber = stepnum + 4294967296
+                FileGet(freeNum, number)
+                If number < 0 Then
+                    item.SendNumber = number + 4294967296
                 Else
-                    item.SendNumber = stepnum
+                    item.SendNumber = number
                 End If
 
 
@@ -887,9 +885,9 @@ Partial Public Class PhoneQQMsg
         Dim byts() As Byte
         Dim freeNum As Integer = FreeFile()
         Dim const_date As Date = New Date(1970, 1, 1, 8, 0, 0)
-        Dim rec_num, flag, flagnum As Integer
+        Dim rec_num As Integer
         Dim item As MsgItem
-        Dim tlv_type, tlv_length, time As Integer, stepnum As Integer
+        Dim tlv_type, time As Integer, number As Integer
         Try
             FileOpen(freeNum, _dataFile, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
 
@@ -906,11 +904,11 @@ Partial Public Class PhoneQQMsg
 
 
                 FileGet(freeNum, tlv_type)
-                FileGet(freeNum, stepnum)
-                If stepnum < 0 Then
-                    item.SendNumber = stepnum + 4294967296
+                FileGet(freeNum, number)
+                If number < 0 Then
+                    item.SendNumber = number + 4294967296
                 Else
-                    item.SendNumber = stepnum
+                    item.SendNumber = number
                 End If
 
 
@@ -949,8 +947,8 @@ Partial Public Class PhoneQQMsg
     End Sub
     Private Sub get_52444244_C()
         Dim byts(3) As Byte
-        Dim freeNum As Integer = FreeFile(), stepnum As Integer, flagnum As Integer
-        Dim rec_num, idx, tlv_typelength, flag, date_inter, time As Integer
+        Dim freeNum As Integer = FreeFile()
+        Dim rec_num, idx, tlv_typelength As Integer
         Dim item As MsgItem
         Dim tlv_typelength_rec As Short
         FileOpen(freeNum, _dataFile, OpenMode.Binary, OpenAccess.Read, OpenShare.LockWrite)
@@ -964,9 +962,9 @@ Partial Public Class PhoneQQMsg
             FileGet(freeNum, byts)
             ' The record count is at offset 12; the next four bytes are skipped, so records start
             ' at offset 20.
-            stepnum = byts(0) * 256 ^ 3 + byts(1) * 256 ^ 2 + byts(2) * 256 + byts(3)
+            rec_num = byts(0) * 256 ^ 3 + byts(1) * 256 ^ 2 + byts(2) * 256 + byts(3)
             FileGet(freeNum, byts)
-            For idx = 1 To stepnum
+            For idx = 1 To rec_num
                 ReDim byts(3)
                 item = New MsgItem
 
@@ -1011,10 +1009,10 @@ Partial Public Class PhoneQQMsg
                 FileGet(freeNum, byts)
                 _msgLst.Add(item)
                 If idx Mod 100 = 0 Then
-                    RaiseEvent Progress(idx, stepnum)
+                    RaiseEvent Progress(idx, rec_num)
                 End If
             Next
-            RaiseEvent Progress(stepnum, stepnum)
+            RaiseEvent Progress(rec_num, rec_num)
             RaiseEvent Complete()
         Catch ex As Exception
             RaiseEvent Fail()
@@ -1024,7 +1022,7 @@ Partial Public Class PhoneQQMsg
     End Sub
     Private Sub get_52444244_D()
         Dim byts(3) As Byte
-        Dim freeNum As Integer = FreeFile(), stepnum, idx, tlv_typelength, time As Integer
+        Dim freeNum As Integer = FreeFile(), number, idx, tlv_typelength, time As Integer
         FileOpen(freeNum, _dataFile, OpenMode.Binary, OpenAccess.Read, OpenShare.LockWrite)
         Dim item As MsgItem
         Dim rec_num As Integer
@@ -1033,11 +1031,11 @@ Partial Public Class PhoneQQMsg
             Seek(freeNum, 5)
             ' Layout D is layout C in little-endian order. FileGet reads its integers directly,
             ' and its text needs no byte swap.
-            FileGet(freeNum, stepnum)
-            If stepnum < 0 Then
-                _selfNumber = stepnum + 4294967296
+            FileGet(freeNum, number)
+            If number < 0 Then
+                _selfNumber = number + 4294967296
             Else
-                _selfNumber = stepnum
+                _selfNumber = number
             End If
 
             ReDim byts(3)
@@ -1048,11 +1046,11 @@ Partial Public Class PhoneQQMsg
                 ReDim byts(3)
                 item = New MsgItem
                 FileGet(freeNum, tlv_typelength)
-                FileGet(freeNum, stepnum)
-                If stepnum < 0 Then
-                    item.SendNumber = stepnum + 4294967296
+                FileGet(freeNum, number)
+                If number < 0 Then
+                    item.SendNumber = number + 4294967296
                 Else
-                    item.SendNumber = stepnum
+                    item.SendNumber = number
                 End If
 
 
@@ -1099,7 +1097,7 @@ Partial Public Class PhoneQQMsg
         freeNum = FreeFile()
         Dim item As MsgItem
         Dim tlv_type As Integer
-        Dim stepflag As Integer = 0, tlv_offset As Long = 0, tlv_size, tlv_typelength As Integer, stepnum, speaker As Integer
+        Dim stepflag As Integer = 0, tlv_offset As Long = 0, tlv_typelength As Integer, speaker As Integer
         Dim stepsize As Integer = 1024 * 50
         Dim totalnum As Integer = Int(fileSize / stepsize)
         Try
@@ -1156,43 +1154,43 @@ Partial Public Class PhoneQQMsg
         End Try
     End Sub
     Public Shared Function GetFileType(fileName As String) As MsgFileType
-        Dim hexType_A As Byte() = {&HA}, hexType_2508() As Byte = {&H25, &H8}
+        Dim hexType_2508() As Byte = {&H25, &H8}
         Dim hexType_00000000(3) As Byte, hexType_52444244 As Byte() = {&H52, &H44, &H42, &H44}, hexType_FFFFFF50 As Byte() = {&HFF, &HFF, &HFF, &H50}
         Dim SQLiteHeader As Byte() = {&H53, &H51, &H4C, &H69, &H74, &H65, &H20, &H66}
-        Dim fileLength As Long = FileLen(fileName), countNum As Integer = FreeFile(), type As Byte(), Result As MsgFileType
-        FileOpen(countNum, fileName, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
+        Dim fileLength As Long = FileLen(fileName), freeNum As Integer = FreeFile(), head As Byte(), Result As MsgFileType
+        FileOpen(freeNum, fileName, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
         If fileLength >= 1 Then
-            ReDim type(0)
+            ReDim head(0)
             ' The third argument 1 makes every read start again at the first byte, so each test
             ' sees the head of the file.
-            FileGet(countNum, type, 1)
+            FileGet(freeNum, head, 1)
             ' A first byte from &HA0 to &HB0 wins before any longer signature is tried, so such
             ' files never reach the later checks.
-            If type(0) >= &HA0 AndAlso type(0) <= &HB0 Then
+            If head(0) >= &HA0 AndAlso head(0) <= &HB0 Then
                 Result = MsgFileType.Hex_A_
             Else
                 If fileLength >= 2 Then
-                    ReDim type(1)
-                    FileGet(countNum, type, 1)
-                    If Compare(type, hexType_2508) Then
+                    ReDim head(1)
+                    FileGet(freeNum, head, 1)
+                    If Compare(head, hexType_2508) Then
                         Result = MsgFileType.Hex_2508
                     Else
                         If fileLength >= 4 Then
-                            ReDim type(3)
-                            FileGet(countNum, type, 1)
-                            If Compare(type, hexType_00000000) Then
+                            ReDim head(3)
+                            FileGet(freeNum, head, 1)
+                            If Compare(head, hexType_00000000) Then
                                 Result = MsgFileType.Hex_00000000
-                            ElseIf Compare(type, hexType_52444244) Then
+                            ElseIf Compare(head, hexType_52444244) Then
                                 ' A match on hexType_52444244 yields Hex_53444244. check_filetype
                                 ' hands that to test_52444244, which chooses layout A, B, C or D.
                                 Result = MsgFileType.Hex_53444244
-                            ElseIf Compare(type, hexType_FFFFFF50) Then
+                            ElseIf Compare(head, hexType_FFFFFF50) Then
                                 Result = MsgFileType.Hex_FFFFFF50
                             Else
                                 If fileLength >= 8 Then
-                                    ReDim type(7)
-                                    FileGet(countNum, type, 1)
-                                    If Compare(type, SQLiteHeader) Then
+                                    ReDim head(7)
+                                    FileGet(freeNum, head, 1)
+                                    If Compare(head, SQLiteHeader) Then
                                         Result = MsgFileType.SQLite
                                     Else
                                         Result = MsgFileType.Unknown
@@ -1212,7 +1210,7 @@ Partial Public Class PhoneQQMsg
         Else
             Result = MsgFileType.Unknown
         End If
-        FileClose(countNum)
+        FileClose(freeNum)
         If Result <> MsgFileType.Unknown Then
             ' Each signature match is confirmed by trial-parsing the first record. If that fails
             ' the result is Unknown and the extension test follows.
@@ -1353,18 +1351,18 @@ Partial Public Class PhoneQQMsg
     End Function
     Private Shared Function test_2508(fileName As String) As MsgFileType
         Dim freeNum As Integer = FreeFile
-        Dim testnum_1 As Integer, msg_lentgh As Short, date_txt() As Byte = New Byte(33) {}, name_txt() As Byte = New Byte(31) {}
-        Dim flags() As Byte = New Byte(2) {}, msgtxt() As Byte, item As New MsgItem
+        Dim testnum_1 As Integer, msg_length As Short, date_txt() As Byte = New Byte(33) {}, name_txt() As Byte = New Byte(31) {}
+        Dim msgtxt() As Byte, item As New MsgItem
 
         Try
             FileOpen(freeNum, fileName, OpenMode.Binary, OpenAccess.Read, OpenShare.Default)
             ' Position 3 skips the two signature bytes.
             Seek(freeNum, 3)
-            FileGet(freeNum, msg_lentgh)
+            FileGet(freeNum, msg_length)
             ' 78 bytes of fixed fields come before the text, so a shorter record is not this
             ' layout.
-            msg_lentgh -= 78
-            If msg_lentgh < 0 Then
+            msg_length -= 78
+            If msg_length < 0 Then
                 FileClose(freeNum)
                 Return MsgFileType.Unknown
             End If
@@ -1378,14 +1376,14 @@ Partial Public Class PhoneQQMsg
             FileGet(freeNum, date_txt)
             Seek(freeNum, Seek(freeNum) + 2)
             FileGet(freeNum, name_txt)
-            ReDim msgtxt(msg_lentgh - 1)
+            ReDim msgtxt(msg_length - 1)
             FileGet(freeNum, msgtxt)
             FileClose(freeNum)
 
-            item.SendNumber = CStr(testnum_1)
-            item.SendName = System.Text.Encoding.Unicode.GetString(name_txt)
+            item.SendNumber = testnum_1
+            item.SendName = Encoding.Unicode.GetString(name_txt)
             item.SendName = item.SendName.Remove(item.SendName.IndexOf(Chr(0)))
-            item.SendDate = CDate("20" & System.Text.Encoding.Unicode.GetString(date_txt))
+            item.SendDate = CDate("20" & Encoding.Unicode.GetString(date_txt))
             item.SendText = Encoding.Unicode.GetString(msgtxt)
             item.SendText = Emotion.ReplaceEmo(item.SendText)
 
@@ -1402,7 +1400,7 @@ Partial Public Class PhoneQQMsg
     Private Shared Function test_52444244(fileName As String) As MsgFileType
         Dim freeNum As Integer = FreeFile(), type As MsgFileType = MsgFileType.Unknown, fileSize As Long = FileLen(fileName)
         Try
-            Dim test_type As Byte, tmpTxt As String, tlv_size As Integer, pos As Long, cn1 As Integer, cn2 As Integer
+            Dim tmpTxt As String, tlv_size As Integer, pos As Long, cn1 As Integer, cn2 As Integer
             FileOpen(freeNum, fileName, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
             Seek(freeNum, 17)
             FileGet(freeNum, tlv_size)

@@ -225,7 +225,7 @@ Public Class LayoutTests
     End Sub
 
     Private Shared Function Scramble(s As String) As String
-        Return Encoding.Unicode.GetString(PhoneQQMsg.DecryptBtys(Encoding.Unicode.GetBytes(s)))
+        Return Encoding.Unicode.GetString(PhoneQQMsg.DecryptByts(Encoding.Unicode.GetBytes(s)))
     End Function
 
     Private Shared Function Md5Hex(s As String) As String
